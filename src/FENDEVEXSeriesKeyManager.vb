@@ -83,8 +83,7 @@ Public Class FENDEVEXSeriesKeyManager
         Dim pSelriNexProperties As IPropertySet
         Dim SelriNexProperties As IPropertySet
         Try
-            AppRefType = Type.GetTypeFromProgID("esriFramework.AppRef")
-            AppRefObject = System.Activator.CreateInstance(AppRefType)
+            AppRefObject = CreateObject("esriFramework.AppRef")
             pApp = AppRefObject
             pMxDoc = pApp.Document
 
@@ -268,8 +267,7 @@ Public Class FENDEVEXSeriesKeyManager
         Dim sKey As String
         Dim SA() As String
 
-        AppRefType = Type.GetTypeFromProgID("esriFramework.AppRef")
-        AppRefObject = System.Activator.CreateInstance(AppRefType)
+        AppRefObject = CreateObject("esriFramework.AppRef")
         pApp = AppRefObject
         pMxDoc = pApp.Document
 
@@ -478,8 +476,7 @@ Public Class FENDEVEXSeriesKeyManager
                 End If
             Next g
 
-            AppRefType = Type.GetTypeFromProgID("esriFramework.AppRef")
-            AppRefObject = System.Activator.CreateInstance(AppRefType)
+            AppRefObject = CreateObject("esriFramework.AppRef")
             pApp = AppRefObject
 
             If bSectionFound Then

@@ -32,8 +32,7 @@ Module General_Functions
         Dim pApp As IApplication
 
         ' The AppRef ProgID gives the running ArcMap application rather than starting a new one.
-        [Type] = System.Type.GetTypeFromProgID("esriFramework.AppRef")
-        vObject = System.Activator.CreateInstance([Type])
+        vObject = CreateObject("esriFramework.AppRef")
         pApp = DirectCast(vObject, IApplication)
 
         If ClearStatusBar = True Then
@@ -112,6 +111,37 @@ Module General_Functions
         oGRH.Dispose()
 
         Return oBMP
+
+    End Function
+
+    Public Function CreateTransFromDC(ByVal hDC As Integer, ByVal lWidth As Integer, ByVal lHeight As Integer) As ITransformation
+
+        'Creates a transformation from map space to the device space of the passed DC. Both
+        '   are the rectangle (0,0)-(lWidth,lHeight), so the symbol is drawn at one pixel a unit.
+
+        Const LOGPIXELSX As Integer = 88
+
+        Dim pBoundsEnvelope As IEnvelope
+        pBoundsEnvelope = New Envelope
+        pBoundsEnvelope.PutCoords(0, 0, lWidth, lHeight)
+
+        Dim DeviceRect As tagRECT
+        DeviceRect.left = 0
+        DeviceRect.top = 0
+        DeviceRect.right = lWidth
+        DeviceRect.bottom = lHeight
+
+        Dim pDisplayTransformation As IDisplayTransformation
+        pDisplayTransformation = New DisplayTransformation
+        pDisplayTransformation.VisibleBounds = pBoundsEnvelope
+        pDisplayTransformation.Bounds = pBoundsEnvelope
+        pDisplayTransformation.DeviceFrame = DeviceRect
+
+        CreateTransFromDC = pDisplayTransformation
+
+        ' Where gdi32 has no GetDeviceCaps, the transformation keeps its default resolution.
+        On Error Resume Next
+        pDisplayTransformation.Resolution = GetDeviceCaps(hDC, LOGPIXELSX)
 
     End Function
 

@@ -181,7 +181,7 @@ Partial Public Class SeriesKeyPropertyPage
 
                 ' AppRef returns the running application, so the command lookup runs against the
                 ' open document.
-                pAppRefSeriesKey = Activator.CreateInstance(System.Type.GetTypeFromProgID("esriFramework.AppRef"))
+                pAppRefSeriesKey = CreateObject("esriFramework.AppRef")
                 pAppSeriesKey = pAppRefSeriesKey
 
                 'Assign our command to our pointer
