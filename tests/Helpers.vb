@@ -83,6 +83,11 @@ Friend Module Helpers
         Return Answering(Sub(pForm) pForm.DialogResult = DialogResult.OK, pWork)
     End Function
 
+    ''' <summary>Runs pWork and checks that it opened no dialog.</summary>
+    Public Sub NoDialog(ByVal pWork As Action)
+        Xunit.Assert.Empty(Answering(pWork))
+    End Sub
+
     Private Function DialogText(ByVal pForm As Form) As String
         Dim pText As FieldInfo = pForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
         If pText IsNot Nothing Then Return CStr(pText.GetValue(pForm))

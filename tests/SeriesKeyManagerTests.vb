@@ -120,7 +120,7 @@ Public Class SeriesKeyManagerTests
         Dim pKeyManager As New FENDEVEXSeriesKeyManager
         Assert.ThrowsAny(Of Exception)(Function() pKeyManager.ParentMapSeriesFrame)
         Assert.ThrowsAny(Of Exception)(Function() pKeyManager.AutoRefresh)
-        pKeyManager.SetKeyFrame(pFrame)
+        NoDialog(Sub() pKeyManager.SetKeyFrame(pFrame))
         Assert.Same(Frame("Series Frame"), pKeyManager.ParentMapSeriesFrame)
         Assert.True(pKeyManager.AutoRefresh)
     End Sub
@@ -138,10 +138,12 @@ Public Class SeriesKeyManagerTests
     Public Sub RefreshMapLabelsEachSeriesPageWithItsBookPage()
         Dim pFrame As IMapFrame = KeyFrame()
         Dim pKeyManager As New FENDEVEXSeriesKeyManager
-        pKeyManager.SetKeyFrame(pFrame)
         Dim pApp As IApplication = New AppRef
         pApp.StatusBar.Message(0) = "Ready"
-        pKeyManager.RefreshMap()
+        NoDialog(Sub()
+                     pKeyManager.SetKeyFrame(pFrame)
+                     pKeyManager.RefreshMap()
+                 End Sub)
 
         Assert.Equal({"Sheet A: page 5", "Sheet B: page 6", "Sheet C: page 7", "Sheet D: page 8"}, Texts(pFrame))
         Dim pPoint As IPoint = CType(KeyLabels(pFrame)(3), IElement).Geometry
@@ -181,8 +183,10 @@ Public Class SeriesKeyManagerTests
         FENDEVEXBookLayoutManager.AddTemplate(SectionKey, TemplateKey, "Map Sheets", Document().PageLayout, 3)
         KeySettings(pFrame).SetProperty("LabelText", "$$PAGE_NUMBER")
         Dim pKeyManager As New FENDEVEXSeriesKeyManager
-        pKeyManager.SetKeyFrame(pFrame)
-        pKeyManager.RefreshMap()
+        NoDialog(Sub()
+                     pKeyManager.SetKeyFrame(pFrame)
+                     pKeyManager.RefreshMap()
+                 End Sub)
         ' Series pages 1 to 3 are entries 3 to 5; page 4 has no entry and takes its own index.
         Assert.Equal({"7", "8", "9", "8"}, Texts(pFrame))
 
@@ -202,9 +206,11 @@ Public Class SeriesKeyManagerTests
         pIndexLayer.FeatureClass.Features(1).Value(0) = ""
         KeySettings(pFrame).SetProperty("LabelText", "[NAME]")
         Dim pKeyManager As New FENDEVEXSeriesKeyManager
-        pKeyManager.SetKeyFrame(pFrame)
-        pKeyManager.RefreshMap()
-        pKeyManager.RefreshMap()
+        NoDialog(Sub()
+                     pKeyManager.SetKeyFrame(pFrame)
+                     pKeyManager.RefreshMap()
+                 End Sub)
+        NoDialog(Sub() pKeyManager.RefreshMap())
         Assert.Equal({"North", "Sheet A", "Sheet C", "Sheet D"}, Texts(pFrame))
     End Sub
 
@@ -214,8 +220,10 @@ Public Class SeriesKeyManagerTests
         KeySettings(pFrame).SetProperty("LabelAngle", 30)
         KeySettings(pFrame).SetProperty("LabelAlignment", "Left")
         Dim pKeyManager As New FENDEVEXSeriesKeyManager
-        pKeyManager.SetKeyFrame(pFrame)
-        pKeyManager.RefreshMap()
+        NoDialog(Sub()
+                     pKeyManager.SetKeyFrame(pFrame)
+                     pKeyManager.RefreshMap()
+                 End Sub)
 
         Dim pLabelSymbol As ISimpleTextSymbol = KeyLabels(pFrame)(0).Symbol
         Assert.Equal(30.0, pLabelSymbol.Angle)

@@ -92,7 +92,7 @@ Public Class SeriesKeyPropertyPageTests
         pPage.cmbMapSeriesFrame.SelectedIndex = 1
         Assert.Equal(6, pSite.Changes)
 
-        pPage.Apply()
+        NoDialog(Sub() pPage.Apply())
         Assert.Equal(SectionKey, KeySettings(pFrame).GetProperty("MapSeriesSectionKey"))
         Assert.Equal(TemplateKey, KeySettings(pFrame).GetProperty("MapSeriesTemplateKey"))
         Assert.Equal("Series Frame", KeySettings(pFrame).GetProperty("MapSeriesFrameName"))
@@ -119,13 +119,15 @@ Public Class SeriesKeyPropertyPageTests
     Public Sub ChangeSymbolStoresTheSymbolChosen()
         Dim pFrame As IMapFrame = KeyFrame()
         Dim pPage As SeriesKeyPropertyPage = OpenPage(pFrame)
+        Dim pPreview As System.Drawing.Image = pPage.picSymbol.Image
         Answering(Sub(pForm)
                       Dim pSizes As ListBox = pForm.Controls.OfType(Of ListBox)().First(Function(pList) IsNumeric(pList.Text))
                       pSizes.SelectedIndex = pSizes.FindStringExact("20")
                       pForm.Controls.OfType(Of Button)().First(Function(pButton) pButton.Text = "OK").PerformClick()
                   End Sub, Sub() Handle(pPage, "cmdProps_Click"))
         Assert.True(pPage.IsPageDirty)
-        pPage.Apply()
+        Assert.NotSame(pPreview, pPage.picSymbol.Image)
+        NoDialog(Sub() pPage.Apply())
         Dim pSymbol As ITextSymbol = KeySettings(pFrame).GetProperty("LabelSymbol")
         Assert.Equal(20.0, pSymbol.Size)
         Assert.Equal(pSymbol.Font.Name & " 20", pSymbol.Text)
@@ -139,7 +141,7 @@ Public Class SeriesKeyPropertyPageTests
         pPage.txtAngle.Text = "45"
         pPage.chkAutoRefresh.Checked = False
         Assert.True(pPage.IsPageDirty)
-        pPage.Apply()
+        NoDialog(Sub() pPage.Apply())
         Assert.Equal("Right", KeySettings(pFrame).GetProperty("LabelAlignment"))
         Assert.Equal(45, KeySettings(pFrame).GetProperty("LabelAngle"))
         Assert.Equal(False, KeySettings(pFrame).GetProperty("AutoRefresh"))
@@ -147,7 +149,7 @@ Public Class SeriesKeyPropertyPageTests
         Assert.Empty(KeyLabels(pFrame))
 
         pPage.txtAngle.Text = "abc"
-        pPage.Apply()
+        NoDialog(Sub() pPage.Apply())
         Assert.Equal(0, KeySettings(pFrame).GetProperty("LabelAngle"))
     End Sub
 
@@ -156,7 +158,7 @@ Public Class SeriesKeyPropertyPageTests
         Dim pFrame As IMapFrame = KeyFrame()
         Dim pPage As SeriesKeyPropertyPage = OpenPage(pFrame)
         pPage.txtAngle.Text = "15"
-        pPage.Apply()
+        NoDialog(Sub() pPage.Apply())
         Assert.False(pPage.IsPageDirty)
         Assert.Equal(15, KeySettings(pFrame).GetProperty("LabelAngle"))
         Assert.Equal(4, KeyLabels(pFrame).Count)
