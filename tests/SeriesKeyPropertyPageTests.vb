@@ -2,7 +2,6 @@ Imports System.Windows.Forms
 Imports ESRI.ArcGIS.ADF.CATIDs
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Display
-Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Framework
 Imports Example.Program
 Imports Microsoft.Win32
