@@ -511,9 +511,9 @@ Public Class FENDEVEXSeriesKeyManager
                         sName = pFrameElementProperties.Name
                         If sName = sFrameName Then
                             pMapSeriesFrame = pFrame
-                            ' The shared map series manager is rebound here even when
-                            ' PersistValues is False, so CanDrawKeyMap also changes it. DrawPage's
-                            ' PageCount and GetPageFeature depend on this binding.
+                            ' The shared map series manager is rebound here to reach the index
+                            ' layer. When PersistValues is False it is bound back below, because
+                            ' DrawPage's PageCount and GetPageFeature depend on this binding.
                             m_pMapSeriesManager.Reset()
                             m_pMapSeriesManager.SetMapFrame(pMapSeriesFrame)
                             pIndexLayer = m_pMapSeriesManager.IndexLayer
@@ -544,6 +544,9 @@ Public Class FENDEVEXSeriesKeyManager
                     m_pIndexLayer = pIndexLayer
                     m_pIndexLayerTable = pIndexLayerTable
                 End If
+            ElseIf Not m_pMapSeriesFrame Is Nothing Then
+                m_pMapSeriesManager.Reset()
+                m_pMapSeriesManager.SetMapFrame(m_pMapSeriesFrame)
             End If
 
             ' Drawing needs both a resolvable map series frame and a label expression that

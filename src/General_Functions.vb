@@ -65,50 +65,51 @@ Module General_Functions
         Dim g_pSymShape As IGeometry
         g_pSymShape = Nothing
 
-        hWND = CInt(0)
-        If hDC <> CInt(0) Then
-            Dim pEnvelope As IEnvelope = New Envelope
+        Try
+            hWND = CInt(0)
+            If hDC <> CInt(0) Then
+                Dim pEnvelope As IEnvelope = New Envelope
 
-            ' Query if the Symbol is a line or a marker symbol and create the appropriate shape
-            If TypeOf symbol Is IMarkerSymbol Then
-                ' hWND is always 0 here, so it acts as a zero margin. For a 40 x 20 image the
-                ' envelope is (0,10)-(40,20): the lower half, as "/" gives 10 for (20 - 0) / 2.
-                pEnvelope.PutCoords(hWND, (height - hWND) / 2, width - hWND, height - hWND)
-            ElseIf TypeOf symbol Is ITextSymbol Then
-                pEnvelope.PutCoords(hWND, (height - hWND) / 2, width - hWND, height - hWND)
-            ElseIf TypeOf symbol Is ILineSymbol Or TypeOf symbol Is ITextSymbol Then
-                pEnvelope.PutCoords(hWND, (height - hWND) / 2, width - hWND, height - hWND)
-            Else
-                ' Any other symbol, such as a fill, gets the whole image, e.g. (0,0)-(40,20).
-                pEnvelope.PutCoords(hWND, hWND, width - hWND, height - hWND)
+                ' Query if the Symbol is a line or a marker symbol and create the appropriate shape
+                If TypeOf symbol Is IMarkerSymbol Then
+                    ' hWND is always 0 here, so it acts as a zero margin. A marker gets the whole
+                    ' image, e.g. (0,0)-(40,20) for a 40 x 20 image, so it sits at the centre.
+                    pEnvelope.PutCoords(hWND, hWND, width - hWND, height - hWND)
+                ElseIf TypeOf symbol Is ITextSymbol Then
+                    pEnvelope.PutCoords(hWND, (height - hWND) / 2, width - hWND, height - hWND)
+                ElseIf TypeOf symbol Is ILineSymbol Or TypeOf symbol Is ITextSymbol Then
+                    pEnvelope.PutCoords(hWND, (height - hWND) / 2, width - hWND, height - hWND)
+                Else
+                    ' Any other symbol, such as a fill, gets the whole image, e.g. (0,0)-(40,20).
+                    pEnvelope.PutCoords(hWND, hWND, width - hWND, height - hWND)
+                End If
+
+                ' Create the ITransformation to transform from Map space to Device space
+                Dim pTrans As ITransformation
+                pTrans = CreateTransFromDC(CInt(hDC), width, height)
+
+                'need to know type of symbol so we can create a proper shape for it
+                g_pSymShape = CreateSymShape(symbol, pEnvelope)
+
+                If (Not pTrans Is Nothing) And (Not g_pSymShape Is Nothing) Then
+                    ' Setup the Symbol
+                    symbol.SetupDC(CInt(hDC), pTrans)
+                    ' Render the symbol to the DC
+                    symbol.Draw(g_pSymShape)
+                    ' Release the Symbol
+                    symbol.ResetDC()
+                Else
+                    ' The device context is still released below when this raises.
+                    Err.Raise(-(2147214496), "basDrawSymbol.DrawToDC", "Could not create required Transformation or Geometry for this draw operation.")
+                End If
+
             End If
-
-            ' Create the ITransformation to transform from Map space to Device space
-            Dim pTrans As ITransformation
-            pTrans = CreateTransFromDC(CInt(hDC), width, height)
-
-            'need to know type of symbol so we can create a proper shape for it
-            g_pSymShape = CreateSymShape(symbol, pEnvelope)
-
-            If (Not pTrans Is Nothing) And (Not g_pSymShape Is Nothing) Then
-                ' Setup the Symbol
-                symbol.SetupDC(CInt(hDC), pTrans)
-                ' Render the symbol to the DC
-                symbol.Draw(g_pSymShape)
-                ' Release the Symbol
-                symbol.ResetDC()
-            Else
-                ' When this raises, nothing in the function handles it, so the ReleaseHdc and
-                ' Dispose calls below are skipped.
-                Err.Raise(-(2147214496), "basDrawSymbol.DrawToDC", "Could not create required Transformation or Geometry for this draw operation.")
-            End If
-
-        End If
-
-        ' The device context must be released before the Graphics is disposed and before the
-        ' bitmap is returned. While it is held, the Graphics cannot draw.
-        oGRH.ReleaseHdc(hDC)
-        oGRH.Dispose()
+        Finally
+            ' The device context must be released before the Graphics is disposed and before the
+            ' bitmap is returned. While it is held, the Graphics cannot draw.
+            oGRH.ReleaseHdc(hDC)
+            oGRH.Dispose()
+        End Try
 
         Return oBMP
 
@@ -152,8 +153,8 @@ Module General_Functions
         If TypeOf pSymbol Is ESRI.ArcGIS.Display.IMarkerSymbol Then
             Dim pEnvArea As ESRI.ArcGIS.Geometry.IArea
             pEnvArea = pEnvelope
-            ' A marker is drawn once, at the centre of the envelope. With the (0,10)-(40,20)
-            ' envelope that point is (20,15).
+            ' A marker is drawn once, at the centre of the envelope. With the (0,0)-(40,20)
+            ' envelope that point is (20,10).
             pGeometry = pEnvArea.Centroid
         ElseIf TypeOf pSymbol Is ESRI.ArcGIS.Display.ILineSymbol Or TypeOf pSymbol Is ESRI.ArcGIS.Display.ITextSymbol Then
             Dim pLine As ESRI.ArcGIS.Geometry.IPolyline

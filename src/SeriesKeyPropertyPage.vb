@@ -679,6 +679,8 @@ Partial Public Class SeriesKeyPropertyPage
             m_sMapSeriesSectionKey = "<None>"
             m_sMapSeriesTemplateKey = "<None>"
             m_sMapSeriesFrameName = "<None>"
+            m_bValidMapSeriesFrame = False
+            cmdExpression.Enabled = False
         Else
             ' The section combo holds "<None>" at index 0 and the sections from 1, so
             ' SelectedIndex is also the 1-based position in m_pSectionKeys. For example, index 2
@@ -718,6 +720,7 @@ Partial Public Class SeriesKeyPropertyPage
 
                 Dim pPageLayout As ESRI.ArcGIS.Carto.IPageLayout
                 pPageLayout = m_pBookLayoutManager.Template(m_sMapSeriesTemplateKey)
+                m_pMapSeriesFrames = New Collection
                 Call GetMapSeriesFrames(pPageLayout)
 
                 For iCount = 1 To m_pMapSeriesFrames.Count
@@ -740,6 +743,8 @@ Partial Public Class SeriesKeyPropertyPage
                     ' The previously chosen frame name does not exist in the new template's
                     ' drawable frames, so it is cleared.
                     m_sMapSeriesFrameName = "<None>"
+                    m_bValidMapSeriesFrame = False
+                    cmdExpression.Enabled = False
 
                 End If
 
@@ -748,6 +753,8 @@ Partial Public Class SeriesKeyPropertyPage
                 ' fall back to "<None>".
                 m_sMapSeriesTemplateKey = "<None>"
                 m_sMapSeriesFrameName = "<None>"
+                m_bValidMapSeriesFrame = False
+                cmdExpression.Enabled = False
 
             End If
         End If
@@ -775,6 +782,8 @@ Partial Public Class SeriesKeyPropertyPage
 
             m_sMapSeriesTemplateKey = "<None>"
             m_sMapSeriesFrameName = "<None>"
+            m_bValidMapSeriesFrame = False
+            cmdExpression.Enabled = False
 
         Else
 
@@ -816,7 +825,8 @@ Partial Public Class SeriesKeyPropertyPage
 
             Else
                 m_sMapSeriesFrameName = "<None>"
-
+                m_bValidMapSeriesFrame = False
+                cmdExpression.Enabled = False
 
             End If
         End If
@@ -844,8 +854,10 @@ Partial Public Class SeriesKeyPropertyPage
             m_bValidMapSeriesFrame = True
             cmdExpression.Enabled = True
         Else
-            ' Choosing "<None>" disables the expression button. The stored frame name and the
-            ' valid flag are left as they were.
+            ' Choosing "<None>" clears the frame name and the valid flag, and disables the
+            ' expression button.
+            m_sMapSeriesFrameName = "<None>"
+            m_bValidMapSeriesFrame = False
             cmdExpression.Enabled = False
         End If
 

@@ -2,6 +2,7 @@ Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Display
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports Example.Program
 Imports FENDEVEXBookLayouts
@@ -81,6 +82,21 @@ Public Class SeriesKeyManagerTests
         Dim pKeyManager As New FENDEVEXSeriesKeyManager
         Assert.True(pKeyManager.CanDrawKeyMap(pFrame))
         Assert.Equal({NotSet}, Answering(Sub() pKeyManager.RefreshMap()))
+
+        ' A check of another key frame, over a series of one page, leaves the bound frame's series.
+        NoDialog(Sub() pKeyManager.SetKeyFrame(pFrame))
+        Dim pPages As New FeatureClass("NAME")
+        pPages.CreateFeature().Shape = New Envelope
+        Dim pSeriesMap As New Map
+        pSeriesMap.AddLayer(New FeatureLayer With {.Name = "Index Grid", .FeatureClass = pPages})
+        Dim pSeriesProperties As Object = CType(Frame("Series Frame"), IElementProperties).CustomProperty
+        CType(Document().PageLayout, IGraphicsContainer).AddElement(New MapFrame(pSeriesMap) With {.Name = "Other Series", .CustomProperty = pSeriesProperties}, 0)
+        Dim pOther As IMapFrame = New MapFrame(New Map)
+        AddKeySettings(pOther)
+        KeySettings(pOther).SetProperty("MapSeriesFrameName", "Other Series")
+        Assert.True(pKeyManager.CanDrawKeyMap(pOther))
+        NoDialog(Sub() pKeyManager.RefreshMap())
+        Assert.Equal(4, KeyLabels(pFrame).Count)
     End Sub
 
     <Fact>

@@ -95,6 +95,24 @@ Public Class SeriesKeyPropertyPageTests
         Assert.Equal(SectionKey, KeySettings(pFrame).GetProperty("MapSeriesSectionKey"))
         Assert.Equal(TemplateKey, KeySettings(pFrame).GetProperty("MapSeriesTemplateKey"))
         Assert.Equal("Series Frame", KeySettings(pFrame).GetProperty("MapSeriesFrameName"))
+
+        ' "<None>" as the frame, or as the template, leaves no frame to draw from.
+        For Each pCombo As ComboBox In {pPage.cmbMapSeriesFrame, pPage.CmbTemplate}
+            pPage.CmbTemplate.SelectedIndex = 1
+            pPage.cmbMapSeriesFrame.SelectedIndex = 1
+            pCombo.SelectedIndex = 0
+            Answering(Sub() pPage.Apply())
+            Assert.Equal("<None>", KeySettings(pFrame).GetProperty("MapSeriesFrameName"))
+            Assert.Equal(False, KeySettings(pFrame).GetProperty("CanDrawKey"))
+        Next
+
+        ' Where the stored section has left the book, the section holding the stored template
+        ' lists its frames once.
+        pFrame = KeyFrame()
+        KeySettings(pFrame).SetProperty("MapSeriesSectionKey", "Old.Section")
+        pPage = OpenPage(pFrame)
+        pPage.cmbSection.SelectedIndex = 1
+        Assert.Equal({"<None>", "Series Frame"}, Items(pPage.cmbMapSeriesFrame))
     End Sub
 
     <Fact>
