@@ -74,7 +74,6 @@ Public Class FENDEVEXSeriesKeyManager
 #Region "Public Functions"
 
     Public Sub SetKeyFrame(ByRef MapFrame As IMapFrame)
-        Dim AppRefType As Type
         Dim AppRefObject As Object
         Dim pApp As IApplication
         Dim pMxDoc As IMxDocument
@@ -230,7 +229,6 @@ Public Class FENDEVEXSeriesKeyManager
     ''' Removes every key label from the key map, then adds one text label per series page.
     ''' </summary>
     Private Sub DrawPage()
-        Dim AppRefType As Type
         Dim AppRefObject As Object
         Dim pApp As IApplication
         Dim pMxDoc As IMxDocument
@@ -442,7 +440,6 @@ Public Class FENDEVEXSeriesKeyManager
         Dim sTemplateKey As String
         Dim sParentSectionKey As String
         Dim sActiveKey As String
-        Dim AppRefType As Type
 
         ' A frame without key properties leaves the result at its default, False, and nothing is
         ' persisted.

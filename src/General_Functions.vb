@@ -28,12 +28,11 @@ Module General_Functions
         'stopped.
 
         Dim vObject As Object
-        Dim [Type] As System.Type
         Dim pApp As IApplication
 
         ' The AppRef ProgID gives the running ArcMap application rather than starting a new one.
         vObject = CreateObject("esriFramework.AppRef")
-        pApp = DirectCast(vObject, IApplication)
+        pApp = vObject
 
         If ClearStatusBar = True Then
             pApp.StatusBar.Message(0) = ""
