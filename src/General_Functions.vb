@@ -54,33 +54,33 @@ Module General_Functions
     Public Function ImageFromSymbol(ByVal symbol As ISymbol, ByVal width As Integer, ByVal height As Integer) As Image
 
         Dim hDC As IntPtr
-        Dim hWND As Integer
+        Dim iMargin As Integer
 
         Dim oBMP As New System.Drawing.Bitmap(width, height)
 
         Dim oGRH As Graphics = Graphics.FromImage(oBMP)
         hDC = oGRH.GetHdc
 
-        Dim g_pSymShape As IGeometry
-        g_pSymShape = Nothing
+        Dim pSymShape As IGeometry
+        pSymShape = Nothing
 
         Try
-            hWND = CInt(0)
-            If hDC <> CInt(0) Then
+            iMargin = 0
+            If hDC <> 0 Then
                 Dim pEnvelope As IEnvelope = New Envelope
 
                 ' Query if the Symbol is a line or a marker symbol and create the appropriate shape
                 If TypeOf symbol Is IMarkerSymbol Then
-                    ' hWND is always 0 here, so it acts as a zero margin. A marker gets the whole
-                    ' image, e.g. (0,0)-(40,20) for a 40 x 20 image, so it sits at the centre.
-                    pEnvelope.PutCoords(hWND, hWND, width - hWND, height - hWND)
+                    ' The margin is always 0. A marker gets the whole image, e.g. (0,0)-(40,20)
+                    ' for a 40 x 20 image, so it sits at the centre.
+                    pEnvelope.PutCoords(iMargin, iMargin, width - iMargin, height - iMargin)
                 ElseIf TypeOf symbol Is ITextSymbol Then
-                    pEnvelope.PutCoords(hWND, (height - hWND) / 2, width - hWND, height - hWND)
+                    pEnvelope.PutCoords(iMargin, (height - iMargin) / 2, width - iMargin, height - iMargin)
                 ElseIf TypeOf symbol Is ILineSymbol Or TypeOf symbol Is ITextSymbol Then
-                    pEnvelope.PutCoords(hWND, (height - hWND) / 2, width - hWND, height - hWND)
+                    pEnvelope.PutCoords(iMargin, (height - iMargin) / 2, width - iMargin, height - iMargin)
                 Else
                     ' Any other symbol, such as a fill, gets the whole image, e.g. (0,0)-(40,20).
-                    pEnvelope.PutCoords(hWND, hWND, width - hWND, height - hWND)
+                    pEnvelope.PutCoords(iMargin, iMargin, width - iMargin, height - iMargin)
                 End If
 
                 ' Create the ITransformation to transform from Map space to Device space
@@ -88,18 +88,18 @@ Module General_Functions
                 pTrans = CreateTransFromDC(CInt(hDC), width, height)
 
                 'need to know type of symbol so we can create a proper shape for it
-                g_pSymShape = CreateSymShape(symbol, pEnvelope)
+                pSymShape = CreateSymShape(symbol, pEnvelope)
 
-                If (Not pTrans Is Nothing) And (Not g_pSymShape Is Nothing) Then
+                If (Not pTrans Is Nothing) And (Not pSymShape Is Nothing) Then
                     ' Setup the Symbol
                     symbol.SetupDC(CInt(hDC), pTrans)
                     ' Render the symbol to the DC
-                    symbol.Draw(g_pSymShape)
+                    symbol.Draw(pSymShape)
                     ' Release the Symbol
                     symbol.ResetDC()
                 Else
                     ' The device context is still released below when this raises.
-                    Err.Raise(-(2147214496), "basDrawSymbol.DrawToDC", "Could not create required Transformation or Geometry for this draw operation.")
+                    Err.Raise(vbObjectError + 7008, "basDrawSymbol.DrawToDC", "Could not create required Transformation or Geometry for this draw operation.")
                 End If
 
             End If
@@ -180,19 +180,19 @@ Module General_Functions
         'Checks the passed in frame for property bag properties.
 
         If HasKeyProperties(pMapFrame) Then
-            Dim pSelriNexProps As IPropertySet
-            Dim pKeyProps As IPropertySet
+            Dim pPropSet As IPropertySet
+            Dim pSelriNexPropSet As IPropertySet
             Dim pElement As IElement
 
             pElement = pMapFrame
             Dim pElemProps As IElementProperties
             pElemProps = pElement
 
-            pSelriNexProps = pElemProps.CustomProperty
-            pKeyProps = pSelriNexProps.GetProperty("SelriNexProperties")
-            GetKeyProperties = pKeyProps.GetProperty("SeriesKeyProperties")
+            pPropSet = pElemProps.CustomProperty
+            pSelriNexPropSet = pPropSet.GetProperty("SelriNexProperties")
+            GetKeyProperties = pSelriNexPropSet.GetProperty("SeriesKeyProperties")
         Else
-            Err.Raise(-(2147220991), "SeriesKeyProperties.GetKeyProperties", "MapFrame has no key properties.")
+            Err.Raise(vbObjectError + 513, "SeriesKeyProperties.GetKeyProperties", "MapFrame has no key properties.")
         End If
 
     End Function
@@ -204,7 +204,7 @@ Module General_Functions
         HasKeyProperties = False
 
         Dim pElement As IElement
-        Dim pSelriNexProps As IPropertySet
+        Dim pPropSet As IPropertySet
 
         'QueryInterface for the IElement Interface
         pElement = pMapFrame
@@ -214,12 +214,12 @@ Module General_Functions
 
             Dim pElemProps As IElementProperties
             pElemProps = pElement
-            pSelriNexProps = pElemProps.CustomProperty
+            pPropSet = pElemProps.CustomProperty
 
-            'Check pSelriNexProps for our Key Props Prop Set
+            'Check pSelriNexPropSet for our Key Props Prop Set
             Dim pKeyProps As IPropertySet
             Dim pSelriNexPropSet As IPropertySet
-            pSelriNexPropSet = pSelriNexProps.GetProperty("SelriNexProperties")
+            pSelriNexPropSet = pPropSet.GetProperty("SelriNexProperties")
             ' From here, errors are ignored for the rest of the function. A missing key leaves
             ' pKeyProps as Nothing, so the result stays False instead of raising.
             On Error Resume Next
@@ -289,7 +289,7 @@ Module General_Functions
 
         ' This raises whenever no frame matches, including when FindMap found no map of that name.
         If pMapFrame Is Nothing Then
-            Err.Raise(-(2147220991), "GeneralFunctions.FindDataFrame", "DataFrame Not found.")
+            Err.Raise(vbObjectError + 513, "GeneralFunctions.FindDataFrame", "DataFrame Not found.")
         End If
 
         pMFrame = pMapFrame
@@ -498,9 +498,9 @@ Module General_Functions
         If HasKeyProperties(pMapFrame) Then
             'Has key Props. Delete them.
             pPropSet = pElemProps.CustomProperty
-            Dim pLogicProps As IPropertySet
-            pLogicProps = pPropSet.GetProperty("SelriNexProperties")
-            pLogicProps.RemoveProperty("SeriesKeyProperties")
+            Dim pSelriNexPropSet As IPropertySet
+            pSelriNexPropSet = pPropSet.GetProperty("SelriNexProperties")
+            pSelriNexPropSet.RemoveProperty("SeriesKeyProperties")
         End If
 
     End Sub
