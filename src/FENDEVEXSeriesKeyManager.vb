@@ -79,8 +79,8 @@ Public Class FENDEVEXSeriesKeyManager
         Dim pMxDoc As IMxDocument
         Dim pElement As IElement
         Dim pElementProperties As IElementProperties
+        Dim pCustomProperties As IPropertySet
         Dim pSelriNexProperties As IPropertySet
-        Dim SelriNexProperties As IPropertySet
         Try
             AppRefObject = CreateObject("esriFramework.AppRef")
             pApp = AppRefObject
@@ -96,10 +96,10 @@ Public Class FENDEVEXSeriesKeyManager
 
             pElement = MapFrame
             pElementProperties = pElement
-            pSelriNexProperties = pElementProperties.CustomProperty
-            SelriNexProperties = pSelriNexProperties.GetProperty("SelriNexProperties")
+            pCustomProperties = pElementProperties.CustomProperty
+            pSelriNexProperties = pCustomProperties.GetProperty("SelriNexProperties")
 
-            SeriesKeyProperties = SelriNexProperties.GetProperty("SeriesKeyProperties")
+            SeriesKeyProperties = pSelriNexProperties.GetProperty("SeriesKeyProperties")
 
             m_sMapSeriesSectionKey = CStr(SeriesKeyProperties.GetProperty("MapSeriesSectionKey"))
             m_sMapSeriesTemplateKey = CStr(SeriesKeyProperties.GetProperty("MapSeriesTemplateKey"))
@@ -108,7 +108,6 @@ Public Class FENDEVEXSeriesKeyManager
             m_sLabelAlignment = CStr(SeriesKeyProperties.GetProperty("LabelAlignment"))
             m_sLabelText = CStr(SeriesKeyProperties.GetProperty("LabelText"))
             m_bAutoRefresh = CBool(SeriesKeyProperties.GetProperty("AutoRefresh"))
-            m_pLabelSymbol = SeriesKeyProperties.GetProperty("LabelSymbol")
             ' The symbol is cloned so that DrawPage's angle and alignment changes go to this copy
             ' and not to the symbol stored in the frame's custom properties.
             Dim pClone As IClone
@@ -190,7 +189,7 @@ Public Class FENDEVEXSeriesKeyManager
     ''' There is no handler here, so the raised error reaches the caller, unlike SetKeyFrame.
     ''' </summary>
     Public Sub AddKeyProperties(ByRef MapFrame As IMapFrame, ByRef SeriesProperties As IPropertySet)
-        Dim bResult As Object
+        Dim bResult As Boolean
 
         bResult = SetKeyProperties(MapFrame, SeriesProperties)
 
@@ -216,7 +215,6 @@ Public Class FENDEVEXSeriesKeyManager
         m_pIndexLayerTable = Nothing
         m_pSectionKeys = Nothing
         m_pTemplateKeys = Nothing
-        m_pMapSeriesFrames = Nothing
         m_pTextSym = Nothing
 
     End Sub
@@ -246,10 +244,9 @@ Public Class FENDEVEXSeriesKeyManager
         Dim pArea As IArea
         Dim pTextSym As ISimpleTextSymbol
 
-        Dim PageOffset As Object
+        Dim PageCount As Integer
         Dim TemplatePage As Integer
-        Dim dPageIndex As Object
-        Dim dPageOffsetIndex As Object
+        Dim iPageOffsetIndex As Integer
         Dim iPageIndex As Integer
         Dim StartPage As Integer
         Dim i As Integer
@@ -260,10 +257,10 @@ Public Class FENDEVEXSeriesKeyManager
         Dim pPageTemplates As Collection
 
         Dim KeyElements As Collection
-        Dim k As Object
+        Dim k As Integer
 
         Dim sKey As String
-        Dim SA() As String
+        Dim sKeyParts() As String
 
         AppRefObject = CreateObject("esriFramework.AppRef")
         pApp = AppRefObject
@@ -309,7 +306,7 @@ Public Class FENDEVEXSeriesKeyManager
         KeyElements = Nothing
 
         ' An empty series adds no labels, but existing key labels have already been removed.
-        PageOffset = m_pMapSeriesManager.PageCount
+        PageCount = m_pMapSeriesManager.PageCount
         StartPage = (m_pBookLayoutManager.SectionStartingPageNumber(m_sMapSeriesSectionKey))
         TemplatePage = 0
 
@@ -334,27 +331,26 @@ Public Class FENDEVEXSeriesKeyManager
         ' now loop through the pages and add labels
         pGraphicsContainer.Reset()
 
-        For dPageIndex = 1 To PageOffset
-            iPageIndex = dPageIndex
+        For iPageIndex = 1 To PageCount
             pFeature = m_pMapSeriesManager.GetPageFeature(iPageIndex)
             TemplatePage = 0
             ' figure out which template page matches the current page
             ' this is used to determine which label (from the set of user defined expressions) is to be used
-            For dPageOffsetIndex = 1 To pPageTemplates.Count
+            For iPageOffsetIndex = 1 To pPageTemplates.Count
                 ' Each section page template key must have the form "templatekey$n" with an
                 ' integer n. A key with no "$", or a non-numeric n, throws here, and RefreshMap
                 ' turns that into an error dialog.
-                sKey = CStr(pPageTemplates(dPageOffsetIndex))
-                SA = Split(sKey, "$")
-                sKey = SA(0)
-                i = CInt(SA(1))
+                sKey = CStr(pPageTemplates(iPageOffsetIndex))
+                sKeyParts = Split(sKey, "$")
+                sKey = sKeyParts(0)
+                i = CInt(sKeyParts(1))
                 If sKey = m_sMapSeriesTemplateKey And i = iPageIndex Then
-                    TemplatePage = CInt(dPageOffsetIndex)
+                    TemplatePage = iPageOffsetIndex
                     Exit For
                 End If
-            Next dPageOffsetIndex
+            Next iPageOffsetIndex
             ' When no template entry matches, the series page index is used as the position. In
-            ' the example above, page 3 would then be labelled 5 + 3 - 1 = 7.
+            ' the example below, page 3 would then be labelled 5 + 3 - 1 = 7.
             If TemplatePage = 0 Then TemplatePage = iPageIndex
 
             ' The printed page number is the page's position in the section's template list,
@@ -394,7 +390,7 @@ Public Class FENDEVEXSeriesKeyManager
                 Call pGraphicsContainer.AddElement(pElement, 0)
             End If
 
-        Next dPageIndex
+        Next iPageIndex
 
         ' Clears the selection so the newly added labels are not left selected.
         pGraphicsContainerSelect = pMap
@@ -412,7 +408,7 @@ Public Class FENDEVEXSeriesKeyManager
         Dim bTemplateFound As Boolean
         Dim bValidExpression As Boolean
         Dim bValidMapSeries As Boolean
-        Dim g As Object
+        Dim g As Integer
         Dim AppRefObject As Object
         Dim pApp As IApplication
         Dim pCustomProperties As IPropertySet
@@ -559,7 +555,7 @@ Public Class FENDEVEXSeriesKeyManager
     ''' searched.
     ''' </summary>
     Private Function GetMapSeriesFrames(ByRef PageLayout As IPageLayout) As Collection
-        Dim i As Object
+        Dim i As Integer
         Dim pElement As IElement
         Dim pSubElement As IElement
         Dim pEnumElement As IEnumElement
