@@ -310,7 +310,7 @@ Partial Public Class SeriesKeyPropertyPage
                 If (General_Functions.HasKeyProperties([object])) Then
                     ' The loop does not stop at the first match. With several key frames in the
                     ' set, the last one is edited.
-                    m_MapFrame = DirectCast([object], IMapFrame)
+                    m_MapFrame = [object]
 
                     Dim pPropertySet As ESRI.ArcGIS.esriSystem.IPropertySet = General_Functions.GetKeyProperties([object])
 
@@ -365,7 +365,7 @@ Partial Public Class SeriesKeyPropertyPage
         m_bAutoRefresh = m_SeriesKeyProperties.GetProperty("AutoRefresh")
 
         'Series Key Properties are valid now set the text Symbol
-        m_pTextSym = CType(CType(m_pLabelSymbol, IClone).Clone, ISimpleTextSymbol)
+        m_pTextSym = CType(m_pLabelSymbol, IClone).Clone
 
         ' This stays False until PopulateForm finds the stored frame among the drawable frames of
         ' the stored template.
@@ -407,66 +407,66 @@ Partial Public Class SeriesKeyPropertyPage
         m_pMapSeriesFrames = New Collection
 
 
-        Dim pMapSeriesLayout As String
-        Dim pSection As String
-        Dim pBook As String
+        Dim sActiveKey As String
+        Dim sSectionKey As String
+        Dim sBookKey As String
 
         ' Sections are listed for the book that owns the active layout. The chain goes active
         ' layout key, then its section, then that section's book.
-        pMapSeriesLayout = m_pTOCLayoutsManager.ActiveKey
-        pSection = m_pBookLayoutManager.ParentSectionKey(pMapSeriesLayout)
-        pBook = m_pBookLayoutManager.ParentBookKey(pSection)
+        sActiveKey = m_pTOCLayoutsManager.ActiveKey
+        sSectionKey = m_pBookLayoutManager.ParentSectionKey(sActiveKey)
+        sBookKey = m_pBookLayoutManager.ParentBookKey(sSectionKey)
 
-        Dim iCount As Object
+        Dim iCount As Integer
 
         ' This replaces the empty collection created above.
-        m_pSectionKeys = m_pBookLayoutManager.SectionKeys(pBook)
+        m_pSectionKeys = m_pBookLayoutManager.SectionKeys(sBookKey)
 
         cmbSection.Items.Clear()
         cmbSection.Items.Add("<None>")
 
 
         Dim sectFound As Boolean = False
-        Dim iIndex1 As Integer
+        Dim iSectionIndex As Integer
         For iCount = 1 To m_pSectionKeys.Count
             If m_sMapSeriesSectionKey = m_pSectionKeys.Item(iCount) Then
                 sectFound = True
-                iIndex1 = iCount
+                iSectionIndex = iCount
             End If
-            Dim pSectionName As String = m_pBookLayoutManager.SectionName(m_pSectionKeys.Item(iCount))
-            cmbSection.Items.Add(pSectionName)
+            Dim sSectionName As String = m_pBookLayoutManager.SectionName(m_pSectionKeys.Item(iCount))
+            cmbSection.Items.Add(sSectionName)
         Next iCount
 
         If sectFound = True Then
-            ' iIndex1 is the 1-based key position, and it matches the combo index because "<None>"
-            ' was added first. When no section matches, nothing is selected and the template and
-            ' frame combos keep whatever items they had.
-            cmbSection.SelectedIndex = iIndex1
+            ' iSectionIndex is the 1-based key position, and it matches the combo index because
+            ' "<None>" was added first. When no section matches, nothing is selected and the
+            ' template and frame combos keep whatever items they had.
+            cmbSection.SelectedIndex = iSectionIndex
             m_pTemplateKeys = m_pBookLayoutManager.TemplateKeys(m_sMapSeriesSectionKey)
 
             CmbTemplate.Items.Clear()
             CmbTemplate.Items.Add("<None>")
             Dim templateFound As Boolean = False
-            Dim iIndex2 As Integer
+            Dim iTemplateIndex As Integer
             For iCount = 1 To m_pTemplateKeys.Count
                 If m_sMapSeriesTemplateKey = m_pTemplateKeys.Item(iCount) Then
                     templateFound = True
-                    iIndex2 = iCount
+                    iTemplateIndex = iCount
                 End If
-                Dim pTemplatename As String
-                pTemplatename = m_pBookLayoutManager.TemplateName(m_pTemplateKeys.Item(iCount))
-                CmbTemplate.Items.Add(pTemplatename)
+                Dim sTemplateName As String
+                sTemplateName = m_pBookLayoutManager.TemplateName(m_pTemplateKeys.Item(iCount))
+                CmbTemplate.Items.Add(sTemplateName)
             Next iCount
 
             If templateFound = True Then
-                CmbTemplate.SelectedIndex = iIndex2
+                CmbTemplate.SelectedIndex = iTemplateIndex
 
                 cmbMapSeriesFrame.Items.Clear()
                 cmbMapSeriesFrame.Items.Add("<None>")
                 Dim frameFound As Boolean = False
-                Dim iIndex3 As Integer
+                Dim iFrameIndex As Integer
 
-                Dim pFrameName As String
+                Dim sFrameName As String
                 Dim pElement As IElement
                 Dim pElemProps As IElementProperties
                 Dim pMapFrame As IMapFrame
@@ -476,22 +476,22 @@ Partial Public Class SeriesKeyPropertyPage
                 Call GetMapSeriesFrames(pPageLayout)
 
                 For iCount = 1 To m_pMapSeriesFrames.Count
-                    pMapFrame = CType(m_pMapSeriesFrames.Item(iCount), IMapFrame)
+                    pMapFrame = m_pMapSeriesFrames.Item(iCount)
                     pElement = pMapFrame
                     pElemProps = pElement
-                    pFrameName = pElemProps.Name
+                    sFrameName = pElemProps.Name
                     ' Frames are matched by element name. If two frames share a name, the last one
                     ' wins for both m_pMapSeriesFrame and the selected index.
-                    If pFrameName = m_sMapSeriesFrameName Then
+                    If sFrameName = m_sMapSeriesFrameName Then
                         m_pMapSeriesFrame = pMapFrame
                         frameFound = True
-                        iIndex3 = iCount
+                        iFrameIndex = iCount
                     End If
-                    cmbMapSeriesFrame.Items.Add(pFrameName)
+                    cmbMapSeriesFrame.Items.Add(sFrameName)
                 Next iCount
 
                 If frameFound = True Then
-                    cmbMapSeriesFrame.SelectedIndex = iIndex3
+                    cmbMapSeriesFrame.SelectedIndex = iFrameIndex
                     m_bValidMapSeriesFrame = True
                 End If
             End If
@@ -538,9 +538,9 @@ Partial Public Class SeriesKeyPropertyPage
 
         'm_SeriesKeyProperties: Store Property Set temporarily. convenient for get/set properties,
 
-        Dim pSectionKey As String
-        Dim pTemplateKey As String
-        Dim pMapSeriesFrame As String
+        Dim sSectionKey As String
+        Dim sTemplateKey As String
+        Dim sMapSeriesFrameName As String
         Dim iAngle As Integer
         Dim sAlignment As String
         Dim sExpression As String
@@ -549,9 +549,9 @@ Partial Public Class SeriesKeyPropertyPage
         Dim lVersion As Integer
         Dim bAutoRefresh As Boolean
 
-        pSectionKey = m_sMapSeriesSectionKey
-        pTemplateKey = m_sMapSeriesTemplateKey
-        pMapSeriesFrame = m_sMapSeriesFrameName
+        sSectionKey = m_sMapSeriesSectionKey
+        sTemplateKey = m_sMapSeriesTemplateKey
+        sMapSeriesFrameName = m_sMapSeriesFrameName
         ' A non-numeric angle is stored as 0, and CInt rounds fractions. For example, "abc" gives
         ' 0 and "12.7" gives 13.
         If IsNumeric(txtAngle.Text) = True Then
@@ -572,9 +572,9 @@ Partial Public Class SeriesKeyPropertyPage
         ' Every update stamps the property set as version 1.
         lVersion = 1 '(V1.01)
 
-        m_SeriesKeyProperties.SetProperty("MapSeriesSectionKey", pSectionKey)
-        m_SeriesKeyProperties.SetProperty("MapSeriesTemplateKey", pTemplateKey)
-        m_SeriesKeyProperties.SetProperty("MapSeriesFrameName", pMapSeriesFrame)
+        m_SeriesKeyProperties.SetProperty("MapSeriesSectionKey", sSectionKey)
+        m_SeriesKeyProperties.SetProperty("MapSeriesTemplateKey", sTemplateKey)
+        m_SeriesKeyProperties.SetProperty("MapSeriesFrameName", sMapSeriesFrameName)
         m_SeriesKeyProperties.SetProperty("LabelAngle", iAngle)
         m_SeriesKeyProperties.SetProperty("LabelAlignment", sAlignment)
         m_SeriesKeyProperties.SetProperty("LabelText", sExpression)
@@ -599,9 +599,9 @@ Partial Public Class SeriesKeyPropertyPage
     ''' collection, or frames from an earlier template stay in the list and shift the combo indexes.
     ''' </summary>
     Private Sub GetMapSeriesFrames(ByRef PageLayout As IPageLayout)
-        Dim Counter As Object
+        Dim Counter As Integer
         Dim pElement As IElement
-        Dim element2 As IElement
+        Dim pSubElement As IElement
         Dim pEnumElement As IEnumElement
         Dim pGraphicsContainer As IGraphicsContainer
         Dim pGroupElement As IGroupElement
@@ -628,23 +628,23 @@ Partial Public Class SeriesKeyPropertyPage
             ElseIf TypeOf pElement Is IEnumElement Then
                 pEnumElement = pElement
                 pEnumElement.Reset()
-                element2 = pEnumElement.Next
-                While Not element2 Is Nothing
-                    If TypeOf element2 Is IMapFrame Then
-                        pMapFrame = element2
+                pSubElement = pEnumElement.Next
+                While Not pSubElement Is Nothing
+                    If TypeOf pSubElement Is IMapFrame Then
+                        pMapFrame = pSubElement
                         If (m_pMapSeriesManager.IsMapSeriesFrame(pMapFrame) AndAlso (m_pMapSeriesManager.CanDrawPages(pMapFrame) = True)) Then
                             m_pMapSeriesFrames.Add(pMapFrame)
                         End If
                     End If
-                    element2 = pEnumElement.Next
+                    pSubElement = pEnumElement.Next
                 End While
 
             ElseIf TypeOf pElement Is IGroupElement Then
                 pGroupElement = pElement
                 For Counter = 0 To pGroupElement.ElementCount - 1
-                    element2 = pGroupElement.Element(Counter)
-                    If TypeOf element2 Is IMapFrame Then
-                        pMapFrame = element2
+                    pSubElement = pGroupElement.Element(Counter)
+                    If TypeOf pSubElement Is IMapFrame Then
+                        pMapFrame = pSubElement
                         If (m_pMapSeriesManager.IsMapSeriesFrame(pMapFrame) AndAlso (m_pMapSeriesManager.CanDrawPages(pMapFrame) = True)) Then
                             m_pMapSeriesFrames.Add(pMapFrame)
                         End If
@@ -691,29 +691,29 @@ Partial Public Class SeriesKeyPropertyPage
             CmbTemplate.Items.Clear()
             CmbTemplate.Items.Add("<None>")
             Dim templateFound As Boolean = False
-            Dim iIndex1 As Integer
+            Dim iTemplateIndex As Integer
 
-            Dim iCount As Object
+            Dim iCount As Integer
             For iCount = 1 To m_pTemplateKeys.Count
                 If m_sMapSeriesTemplateKey = m_pTemplateKeys.Item(iCount) Then
                     templateFound = True
-                    iIndex1 = iCount
+                    iTemplateIndex = iCount
                 End If
-                Dim pName As String
-                pName = m_pBookLayoutManager.TemplateName(m_pTemplateKeys.Item(iCount))
-                CmbTemplate.Items.Add(pName)
+                Dim sTemplateName As String
+                sTemplateName = m_pBookLayoutManager.TemplateName(m_pTemplateKeys.Item(iCount))
+                CmbTemplate.Items.Add(sTemplateName)
             Next iCount
 
             If templateFound = True Then
-                CmbTemplate.SelectedIndex = iIndex1
+                CmbTemplate.SelectedIndex = iTemplateIndex
 
 
                 cmbMapSeriesFrame.Items.Clear()
                 cmbMapSeriesFrame.Items.Add("<None>")
                 Dim frameFound As Boolean = False
-                Dim iIndex2 As Integer
+                Dim iFrameIndex As Integer
 
-                Dim pFrameName As String
+                Dim sFrameName As String
                 Dim pElement As IElement
                 Dim pElemProps As IElementProperties
                 Dim pMapFrame As IMapFrame
@@ -724,20 +724,20 @@ Partial Public Class SeriesKeyPropertyPage
                 Call GetMapSeriesFrames(pPageLayout)
 
                 For iCount = 1 To m_pMapSeriesFrames.Count
-                    pMapFrame = CType(m_pMapSeriesFrames.Item(iCount), IMapFrame)
+                    pMapFrame = m_pMapSeriesFrames.Item(iCount)
                     pElement = pMapFrame
                     pElemProps = pElement
-                    pFrameName = pElemProps.Name
-                    If pFrameName = m_sMapSeriesFrameName Then
+                    sFrameName = pElemProps.Name
+                    If sFrameName = m_sMapSeriesFrameName Then
                         m_pMapSeriesFrame = pMapFrame
                         frameFound = True
-                        iIndex2 = iCount
+                        iFrameIndex = iCount
                     End If
-                    cmbMapSeriesFrame.Items.Add(pFrameName)
+                    cmbMapSeriesFrame.Items.Add(sFrameName)
                 Next iCount
 
                 If frameFound = True Then
-                    cmbMapSeriesFrame.SelectedIndex = iIndex2
+                    cmbMapSeriesFrame.SelectedIndex = iFrameIndex
 
                 Else
                     ' The previously chosen frame name does not exist in the new template's
@@ -795,33 +795,33 @@ Partial Public Class SeriesKeyPropertyPage
             m_pMapSeriesFrames = New Collection
 
             Dim frameFound As Boolean = False
-            Dim iIndex1 As Integer
+            Dim iFrameIndex As Integer
 
-            Dim pFrameName As String
+            Dim sFrameName As String
             Dim pElement As IElement
             Dim pElemProps As IElementProperties
             Dim pMapFrame As IMapFrame
 
-            Dim iCount As Object
+            Dim iCount As Integer
             Dim pPageLayout As ESRI.ArcGIS.Carto.IPageLayout
             pPageLayout = m_pBookLayoutManager.Template(m_sMapSeriesTemplateKey)
             Call GetMapSeriesFrames(pPageLayout)
 
             For iCount = 1 To m_pMapSeriesFrames.Count
-                pMapFrame = CType(m_pMapSeriesFrames.Item(iCount), IMapFrame)
+                pMapFrame = m_pMapSeriesFrames.Item(iCount)
                 pElement = pMapFrame
                 pElemProps = pElement
-                pFrameName = pElemProps.Name
-                If pFrameName = m_sMapSeriesFrameName Then
+                sFrameName = pElemProps.Name
+                If sFrameName = m_sMapSeriesFrameName Then
                     m_pMapSeriesFrame = pMapFrame
                     frameFound = True
-                    iIndex1 = iCount
+                    iFrameIndex = iCount
                 End If
-                cmbMapSeriesFrame.Items.Add(pFrameName)
+                cmbMapSeriesFrame.Items.Add(sFrameName)
             Next iCount
 
             If frameFound = True Then
-                cmbMapSeriesFrame.SelectedIndex = iIndex1
+                cmbMapSeriesFrame.SelectedIndex = iFrameIndex
 
             Else
                 m_sMapSeriesFrameName = "<None>"
